@@ -1,0 +1,50 @@
+''' <summary>J1 and J4: the form as the program starts it, and the rules between its options.</summary>
+Public Class FormTests
+
+    <Fact>
+    Public Sub StartsWithItsLayoutAndDefaults()
+        Using program As New ProgramUnderTest()
+            program.OnUi(Sub()
+                             Assert.Equal("23.976", program.Control(Of ComboBox)("cmbFrmRt").Text)
+                             Assert.Equal({"23.976", "24", "25", "29.97", "30", "59.94"}, program.Control(Of ComboBox)("cmbFrmRt").Items.Cast(Of String)())
+                             Assert.True(program.Control(Of RadioButton)("formopt1").Checked)
+                             Assert.True(program.Control(Of RadioButton)("bitropt3").Checked)
+                             Assert.True(program.Control(Of RadioButton)("resopt01").Checked)
+                             Assert.True(program.Control(Of RadioButton)("audioac3").Checked)
+                             Assert.NotNull(program.Form.BackgroundImage)
+                             Assert.NotNull(program.Control(Of PictureBox)("PictureBox1").Image)
+                             Assert.NotNull(program.Control(Of PictureBox)("PictureBox3").Image)
+                             Assert.Equal(" ", program.Control(Of TextBox)("SSIFLoca").Text.Substring(0, 1))
+                         End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OptionsFollowEachOther()
+        Using program As New ProgramUnderTest()
+            program.OnUi(Sub()
+                             Dim audio = Function(name As String) program.Control(Of RadioButton)(name)
+                             program.Control(Of RadioButton)("formopt2").Checked = True
+                             Assert.True(audio("audiopcm").Checked)
+                             Assert.False(audio("audioac3").Enabled)
+                             program.Control(Of RadioButton)("formopt4").Checked = True
+                             Assert.True(audio("audiomp3").Checked)
+                             program.Control(Of RadioButton)("formopt3").Checked = True
+                             Assert.True(audio("audioac3").Checked)
+                             Assert.False(audio("audiomp3").Enabled)
+                             program.Control(Of RadioButton)("formopt5").Checked = True
+                             Assert.True(audio("audiomp3").Checked)
+
+                             program.Control(Of RadioButton)("bitropt5").Checked = True
+                             Assert.True(program.Control(Of RadioButton)("formopt1").Checked)
+                             Assert.False(program.Control(Of RadioButton)("formopt2").Enabled)
+                             Assert.False(program.Control(Of RadioButton)("formopt4").Enabled)
+                             Assert.False(program.Control(Of RadioButton)("formopt5").Enabled)
+
+                             program.Control(Of TextBox)("manubitr").Text = "12"
+                             Assert.True(program.Control(Of RadioButton)("bitropt4").Checked)
+                             Assert.True(program.Control(Of RadioButton)("formopt2").Enabled)
+                         End Sub)
+        End Using
+    End Sub
+End Class
