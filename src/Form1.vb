@@ -74,8 +74,7 @@ Public Class Form1
         Me.Enabled = False
         On Error Resume Next
         ' The log is deleted first so that its presence after the run shows that this run of
-        ' eac3to produced it. The file system ignores case, so "sound - log.txt" below names the
-        ' same file.
+        ' eac3to produced it.
         If System.IO.File.Exists(logname) = True Then
             System.IO.File.Delete(logname)
         End If 'delete log files
@@ -98,7 +97,7 @@ Public Class Form1
         proc.WaitForExit()
 
 
-        If My.Computer.FileSystem.FileExists("sound - log.txt") = False Then
+        If My.Computer.FileSystem.FileExists(logname) = False Then
             Me.Enabled = True
             If MsgBox("Error - EAC3TO could not read audio. Do you want to re-run to view BAT data? You will need to close the pop up window manually.", MsgBoxStyle.YesNo, "Error") = MsgBoxResult.Yes Then
                 sw = File.CreateText("eac3bat.bat")
@@ -123,8 +122,8 @@ Public Class Form1
         End If
 
         audiotrk.Items.Clear()
-        If System.IO.File.Exists("sound - log.txt") = True Then
-            sr = New StreamReader("sound - log.txt") 'read log file
+        If System.IO.File.Exists(logname) = True Then
+            sr = New StreamReader(logname) 'read log file
 
 
             While sr.Peek <> -1

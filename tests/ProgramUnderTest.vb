@@ -10,8 +10,13 @@ Friend Class ProgramUnderTest
 
     Public ReadOnly Form As Form
     Private ReadOnly uiThread As Threading.Thread
+    Private lastClick As IAsyncResult
 
     Public Sub New()
+        ' A program started on its own sees its folder with a trailing separator, which the code
+        ' relies on; the test host's folder has none.
+        Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
+        setup.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Dim entry = GetType(WindowsApplication1.Form1).Assembly.EntryPoint
         uiThread = New Threading.Thread(Sub() entry.Invoke(Nothing, New Object() {New String() {}}))
@@ -34,7 +39,7 @@ Friend Class ProgramUnderTest
 
     ''' <summary>Clicks without waiting, since the handler may open a dialog or wait for a bat.</summary>
     Public Sub Click(name As String)
-        Form.BeginInvoke(New Action(Sub() Control(Of Button)(name).PerformClick()))
+        lastClick = Form.BeginInvoke(New Action(Sub() Control(Of Button)(name).PerformClick()))
     End Sub
 
     ''' <summary>Answers the next message box and returns its text.</summary>
@@ -51,7 +56,7 @@ Friend Class ProgramUnderTest
         Dim dialog = WaitForForm(Function(f) f IsNot Form AndAlso f.GetType().Name <> "MessageBoxForm", 30)
         OnUi(Sub()
                  Dim all = dialog.Controls.Cast(Of Control)().SelectMany(AddressOf Descendants).ToList()
-                 all.OfType(Of ComboBox)().First(Function(c) c.Name = "" OrElse c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                 all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                  all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
              End Sub)
         WaitUntil(Function() Not FormsOpen().Contains(dialog), 10)
@@ -64,9 +69,9 @@ Friend Class ProgramUnderTest
         WaitUntil(Function() Not FormsOpen().Contains(dialog), 10)
     End Sub
 
-    ''' <summary>Waits until the form has finished a click: enabled and answering again.</summary>
-    Public Sub WaitIdle()
-        WaitUntil(Function() OnUi(Function() Form.Enabled), 120)
+    ''' <summary>Waits until the handler of the last click has returned.</summary>
+    Public Sub WaitIdle(Optional seconds As Integer = 120)
+        WaitUntil(Function() lastClick.IsCompleted, seconds)
     End Sub
 
     Private Shared Function Descendants(c As Control) As IEnumerable(Of Control)
@@ -99,7 +104,10 @@ Friend Class ProgramUnderTest
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        OnUi(Sub() Form.Close())
+        For Each dialog In FormsOpen().Where(Function(f) f IsNot Form)
+            Form.BeginInvoke(New Action(Sub() dialog.DialogResult = DialogResult.Cancel))
+        Next
+        Form.BeginInvoke(New Action(Sub() Form.Close()))
         uiThread.Join(10000)
     End Sub
 End Class
