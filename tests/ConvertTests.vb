@@ -1,0 +1,146 @@
+Imports System.IO
+
+''' <summary>J5 to J10: Start checks the choices, then each format leaves its files.</summary>
+Public Class ConvertTests
+
+    Private ReadOnly outputFolder As String = Path.Combine(Path.GetTempPath(), "ssif-tests", "out")
+
+    ''' <summary>Opens the input, names the output (none when Nothing) and picks the format.</summary>
+    Private Function Prepare(input As String, output As String, format As String) As ProgramUnderTest
+        Dim program As New ProgramUnderTest()
+        program.Click("btnOpenF")
+        program.ChooseFile(input)
+        program.WaitIdle()
+        If output IsNot Nothing Then
+            If Directory.Exists(outputFolder) Then Directory.Delete(outputFolder, True)
+            Directory.CreateDirectory(outputFolder)
+            program.Click("btnOutpt")
+            program.ChooseFile(Path.Combine(outputFolder, output))
+            program.WaitIdle()
+        End If
+        program.OnUi(Sub() program.Control(Of RadioButton)(format).Checked = True)
+        Return program
+    End Function
+
+    ''' <summary>Starts the conversion and answers Yes to its closing message.</summary>
+    Private Shared Sub Convert(program As ProgramUnderTest)
+        program.Click("btnStart")
+        Assert.StartsWith("Conversion complete.", program.Answer(DialogResult.Yes, 600))
+        program.WaitIdle()
+    End Sub
+
+    ''' <summary>codec|width|height of each stream, e.g. "h264|1920|1080 ac3".</summary>
+    Private Shared Function Streams(file As String) As String
+        Assert.True(IO.File.Exists(file), file)
+        Return Media.Run("ffprobe", "-v error -show_entries stream=codec_name,width,height -of compact=p=0:nk=1 """ & file & """").Trim().Replace(vbLf, " ")
+    End Function
+
+    ''' <summary>PSNR in dB between the output's frames and the two eyes of the input put together.</summary>
+    Private Shared Function LikeEyes(output As String, input As String, stack As String) As Double
+        Dim graph = "[1:v:0][1:v:1]" & stack & ",scale=1920:1080,format=yuv420p[eyes];[0:v]format=yuv420p[out];[out][eyes]psnr"
+        Dim info As New ProcessStartInfo("ffmpeg", "-i """ & output & """ -i """ & input & """ -filter_complex """ & graph & """ -f null -") With {.UseShellExecute = False, .RedirectStandardError = True}
+        Using proc = Process.Start(info)
+            Dim log = proc.StandardError.ReadToEnd()
+            proc.WaitForExit()
+            Return Double.Parse(Text.RegularExpressions.Regex.Match(log, "average:([0-9.]+)").Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub MkvLeavesLeftAndRightFiles()
+        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
+        Using program = Prepare(input, "out.xxx", "formopt1")
+            Convert(program)
+            Assert.Equal("h264|1920|1080 ac3", Streams(Path.Combine(outputFolder, "out-l.mkv")))
+            Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.mkv")))
+            Assert.Equal("24000/1001", Media.Run("ffprobe", "-v error -show_entries stream=r_frame_rate -of csv=p=0 """ & Path.Combine(outputFolder, "out-l.mkv") & """").Split(CChar(vbLf))(0))
+            Assert.DoesNotContain("cabac=0", File.ReadAllText(Path.Combine(outputFolder, "out-l.mkv")))
+            Assert.False(File.Exists("left_f.h264"))
+            Assert.False(File.Exists("right_f.h264"))
+        End Using
+        Using program = Prepare(input, "out.xxx", "formopt1")
+            program.OnUi(Sub() program.Control(Of RadioButton)("bitropt5").Checked = True)
+            Convert(program)
+            ' The input's eyes were made with x264's ultrafast preset, which writes cabac=0.
+            Assert.Contains("cabac=0", File.ReadAllText(Path.Combine(outputFolder, "out-l.mkv")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AviLeavesLeftAndRightFiles()
+        Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", True), "out.xxx", "formopt2")
+            Convert(program)
+            Assert.Equal("h264|1920|1080 pcm_s16le", Streams(Path.Combine(outputFolder, "out-l.avi")))
+            Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.avi")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SideBySideMasterPutsTheEyesSideBySide()
+        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
+        Using program = Prepare(input, "out.xxx", "formopt3")
+            Convert(program)
+            Dim output = Path.Combine(outputFolder, "out.mkv")
+            Assert.Equal("h264|1920|1080 ac3", Streams(output))
+            Assert.InRange(LikeEyes(output, input, "hstack"), 20, 100)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HalfSideBySidePutsTheEyesSideBySide()
+        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
+        Using program = Prepare(input, "out.xxx", "formopt4")
+            Convert(program)
+            Dim output = Path.Combine(outputFolder, "out.avi")
+            Assert.Equal("h264|1920|1080 mp3", Streams(output))
+            Assert.InRange(LikeEyes(output, input, "hstack"), 20, 100)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OverUnderPutsTheLeftEyeAbove()
+        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
+        Using program = Prepare(input, "out.xxx", "formopt5")
+            program.OnUi(Sub() program.Control(Of RadioButton)("audiopcm").Checked = True)
+            Convert(program)
+            Dim output = Path.Combine(outputFolder, "out.avi")
+            Assert.Equal("h264|1920|1080 pcm_s16le", Streams(output))
+            Assert.InRange(LikeEyes(output, input, "vstack"), 20, 100)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartChecksTheChoicesFirst()
+        Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", False), "out.xxx", "formopt1")
+            Dim stopsWith = Sub(message As String)
+                                File.WriteAllText("marker.txt", "")
+                                program.Click("btnStart")
+                                Assert.StartsWith(message, program.Answer(DialogResult.No))
+                                program.WaitIdle()
+                                Assert.True(File.Exists("marker.txt"), "a bat ran")
+                            End Sub
+            For Each bitrate In {"41", "0", "fast"}
+                program.OnUi(Sub() program.Control(Of TextBox)("manubitr").Text = bitrate)
+                stopsWith("Please enter a valid bitrate (1-40)")
+            Next
+            program.OnUi(Sub() program.Control(Of TextBox)("manubitr").Text = "12.5")
+            stopsWith("Please enter whole numbers only")
+            program.OnUi(Sub()
+                             program.Control(Of RadioButton)("bitropt3").Checked = True
+                             program.Control(Of ComboBox)("cmbFrmRt").SelectedIndex = 2
+                         End Sub)
+            stopsWith("HD1080 content usually has a frame rate of 24000/1001. You have selected 25 fps.")
+        End Using
+
+        ' No output chosen: Yes writes the results into the program's folder, video only here.
+        Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", False), Nothing, "formopt1")
+            program.Click("btnStart")
+            Assert.StartsWith("No output directory selected", program.Answer(DialogResult.Yes))
+            Assert.StartsWith("Conversion complete.", program.Answer(DialogResult.No, 600))
+            program.WaitIdle()
+            Assert.Equal("h264|1920|1080", Streams("left.mkv"))
+            Assert.Equal("h264|1920|1080", Streams("right.mkv"))
+            Assert.True(File.Exists("left_f.h264"))
+        End Using
+    End Sub
+End Class
