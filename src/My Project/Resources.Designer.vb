@@ -3,9 +3,6 @@
 ' Resources.resx beside this file (blank placeholders in src/Resources).
 '------------------------------------------------------------------------------
 
-Option Strict On
-Option Explicit On
-
 Namespace My.Resources
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
