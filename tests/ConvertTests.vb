@@ -8,15 +8,11 @@ Public Class ConvertTests
     ''' <summary>Opens the input, names the output (none when Nothing) and picks the format.</summary>
     Private Function Prepare(input As String, output As String, format As String) As ProgramUnderTest
         Dim program As New ProgramUnderTest()
-        program.Click("btnOpenF")
-        program.ChooseFile(input)
-        program.WaitIdle()
+        program.ClickAndChoose("btnOpenF", input)
         If output IsNot Nothing Then
             If Directory.Exists(outputFolder) Then Directory.Delete(outputFolder, True)
             Directory.CreateDirectory(outputFolder)
-            program.Click("btnOutpt")
-            program.ChooseFile(Path.Combine(outputFolder, output))
-            program.WaitIdle()
+            program.ClickAndChoose("btnOutpt", Path.Combine(outputFolder, output))
         End If
         program.OnUi(Sub() program.Control(Of RadioButton)(format).Checked = True)
         Return program
@@ -75,37 +71,17 @@ Public Class ConvertTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SideBySideMasterPutsTheEyesSideBySide()
+    <Theory>
+    <InlineData("formopt3", "audioac3", "out.mkv", "h264|1920|1080 ac3", "hstack")>
+    <InlineData("formopt4", "audiomp3", "out.avi", "h264|1920|1080 mp3", "hstack")>
+    <InlineData("formopt5", "audiopcm", "out.avi", "h264|1920|1080 pcm_s16le", "vstack")>
+    Public Sub CombinedFormatsPutTheEyesTogether(format As String, audio As String, output As String, expected As String, stack As String)
         Dim input = Media.Ssif("1920x1080", "24000/1001", True)
-        Using program = Prepare(input, "out.xxx", "formopt3")
+        Using program = Prepare(input, "out.xxx", format)
+            program.OnUi(Sub() program.Control(Of RadioButton)(audio).Checked = True)
             Convert(program)
-            Dim output = Path.Combine(outputFolder, "out.mkv")
-            Assert.Equal("h264|1920|1080 ac3", Streams(output))
-            Assert.InRange(LikeEyes(output, input, "hstack"), 20, 100)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub HalfSideBySidePutsTheEyesSideBySide()
-        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
-        Using program = Prepare(input, "out.xxx", "formopt4")
-            Convert(program)
-            Dim output = Path.Combine(outputFolder, "out.avi")
-            Assert.Equal("h264|1920|1080 mp3", Streams(output))
-            Assert.InRange(LikeEyes(output, input, "hstack"), 20, 100)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub OverUnderPutsTheLeftEyeAbove()
-        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
-        Using program = Prepare(input, "out.xxx", "formopt5")
-            program.OnUi(Sub() program.Control(Of RadioButton)("audiopcm").Checked = True)
-            Convert(program)
-            Dim output = Path.Combine(outputFolder, "out.avi")
-            Assert.Equal("h264|1920|1080 pcm_s16le", Streams(output))
-            Assert.InRange(LikeEyes(output, input, "vstack"), 20, 100)
+            Assert.Equal(expected, Streams(Path.Combine(outputFolder, output)))
+            Assert.InRange(LikeEyes(Path.Combine(outputFolder, output), input, stack), 20, 100)
         End Using
     End Sub
 

@@ -62,6 +62,13 @@ Friend Class ProgramUnderTest
         WaitUntil(Function() Not FormsOpen().Contains(dialog), 10)
     End Sub
 
+    ''' <summary>Clicks a button, picks a file in the dialog that it opens, and waits for the handler.</summary>
+    Public Sub ClickAndChoose(button As String, path As String)
+        Click(button)
+        ChooseFile(path)
+        WaitIdle()
+    End Sub
+
     ''' <summary>Presses Cancel in the next file dialog.</summary>
     Public Sub CancelFile()
         Dim dialog = WaitForForm(Function(f) f IsNot Form AndAlso f.GetType().Name <> "MessageBoxForm", 30)
