@@ -771,7 +771,8 @@ Public Class Form1
             End If
 
             sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i sound." + sreshelp + " -i left_f.avi  -vcodec copy -acodec copy left_aud.avi")
-
+        Else
+            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i left_f.avi  -vcodec copy left_aud.avi")
         End If
 
         sw.WriteLine("del process.bat")

@@ -69,6 +69,11 @@ Public Class ConvertTests
             Assert.Equal("h264|1920|1080 pcm_s16le", Streams(Path.Combine(outputFolder, "out-l.avi")))
             Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.avi")))
         End Using
+        Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", False), "out.xxx", "formopt2")
+            Convert(program)
+            Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-l.avi")))
+            Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.avi")))
+        End Using
     End Sub
 
     <Theory>

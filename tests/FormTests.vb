@@ -1,4 +1,4 @@
-''' <summary>J1 and J4: the form as the program starts it, and the rules between its options.</summary>
+''' <summary>J1, J4 and J11: the form as the program starts it, the rules between its options, and the donate picture.</summary>
 Public Class FormTests
 
     <Fact>
@@ -45,6 +45,24 @@ Public Class FormTests
                              Assert.True(program.Control(Of RadioButton)("bitropt4").Checked)
                              Assert.True(program.Control(Of RadioButton)("formopt2").Enabled)
                          End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DonatePictureHandsTheAddressToTheBrowser()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "ssif-tests")
+        Dim browser = IO.Path.Combine(folder, "browser.sh")
+        Dim opened = IO.Path.Combine(folder, "browser.txt")
+        IO.Directory.CreateDirectory(folder)
+        IO.File.Delete(opened)
+        IO.File.WriteAllText(browser, "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
+        Media.Run("chmod", "+x """ & browser & """")
+        Environment.SetEnvironmentVariable("BROWSER", browser)
+        Using program As New ProgramUnderTest()
+            program.OnUi(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(program.Control(Of PictureBox)("PictureBox1"), {EventArgs.Empty}))
+            ProgramUnderTest.WaitUntil(Function() IO.File.Exists(opened) AndAlso New IO.FileInfo(opened).Length > 0, 30)
+            Assert.Equal("https://www.paypal.com/cgi-bin/webscr?cmd=_donations&business=donations@mail.example&lc=GB&item_name=Donation&no_note=0&currency_code=GBP&bn=PP-DonationsBF:btn_donateCC_LG.gif:NonHostedGuest", IO.File.ReadAllText(opened))
+            Assert.True(program.OnUi(Function() program.Form.Visible))
         End Using
     End Sub
 End Class

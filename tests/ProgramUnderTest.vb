@@ -102,7 +102,7 @@ Friend Class ProgramUnderTest
         Return found
     End Function
 
-    Private Shared Sub WaitUntil(condition As Func(Of Boolean), seconds As Integer)
+    Friend Shared Sub WaitUntil(condition As Func(Of Boolean), seconds As Integer)
         Dim limit = DateTime.Now.AddSeconds(seconds)
         While Not condition()
             If DateTime.Now > limit Then Throw New TimeoutException("Waited " & seconds & " s")
