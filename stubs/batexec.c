@@ -54,8 +54,9 @@ int execve(const char *path, char *const argv[], char *const envp[])
         char *const shell_argv[] = { comspec, "/c", (char *)path, NULL };
         return real_execve(comspec, shell_argv, envp);
     }
-    if (web_address(path)) {
-        char *const open_argv[] = { "xdg-open", web_address(path), NULL };
+    char *address = web_address(path);
+    if (address) {
+        char *const open_argv[] = { "xdg-open", address, NULL };
         return execvpe("xdg-open", open_argv, envp);
     }
     return real_execve(path, argv, envp);

@@ -50,10 +50,9 @@ Public Class FormTests
 
     <Fact>
     Public Sub DonatePictureHandsTheAddressToTheBrowser()
-        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "ssif-tests")
-        Dim browser = IO.Path.Combine(folder, "browser.sh")
-        Dim opened = IO.Path.Combine(folder, "browser.txt")
-        IO.Directory.CreateDirectory(folder)
+        Dim browser = IO.Path.Combine(Media.folder, "browser.sh")
+        Dim opened = IO.Path.Combine(Media.folder, "browser.txt")
+        IO.Directory.CreateDirectory(Media.folder)
         IO.File.Delete(opened)
         IO.File.WriteAllText(browser, "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
         Media.Run("chmod", "+x """ & browser & """")

@@ -8,7 +8,7 @@ Imports System.IO
 ''' </summary>
 Friend Module Media
 
-    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "ssif-tests")
+    Public ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "ssif-tests")
 
     ''' <summary>A 3D file of the given size and rate (e.g. "1920x1080", "24000/1001").</summary>
     Public Function Ssif(size As String, rate As String, withAudio As Boolean) As String
