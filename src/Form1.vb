@@ -84,7 +84,7 @@ Public Class Form1
         sw.WriteLine("echo Please wait while audio tracks are read")
         ' The bat is written to and run from the current directory and deletes itself as its last
         ' step.
-        sw.WriteLine(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe " + funcBatArg(SSIFLoca.Text) + " 99:sound.wav")
+        sw.WriteLine(funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe") + " " + funcBatArg(SSIFLoca.Text) + " 99:sound.wav")
         sw.WriteLine("echo complete")
         sw.WriteLine("del eac3bat.bat")
         sw.Close()
@@ -103,7 +103,7 @@ Public Class Form1
                 sw = File.CreateText("eac3bat.bat")
                 sw.WriteLine("@echo off")
                 sw.WriteLine("echo Please wait while audio tracks are read")
-                sw.WriteLine(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe " + funcBatArg(SSIFLoca.Text) + " 99:sound.wav")
+                sw.WriteLine(funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe") + " " + funcBatArg(SSIFLoca.Text) + " 99:sound.wav")
                 ' Same command with a pause, so the console stays open for the user to read the
                 ' eac3to output.
                 sw.WriteLine("pause")
@@ -538,13 +538,15 @@ Public Class Form1
         sw.Close()
 
 
-        ' The two pipe bats are started without waiting and before ldecodp.exe, and only the
-        ' decoder is waited on. When it exits, both consoles are asked to close.
+        ' The two pipe bats are started without waiting and before ldecodp.exe. The decoder is
+        ' waited on, then the encoder bat, so right_f.h264 is complete; then both consoles are asked
+        ' to close.
         proc = System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         proc1 = System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory() & "process1.bat")
 
         proc2 = System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory() & "ldecodp.exe")
         proc2.WaitForExit()
+        proc1.WaitForExit()
 
         proc1.CloseMainWindow()
         proc.CloseMainWindow()
@@ -572,7 +574,7 @@ Public Class Form1
         If audiocnum <> 0 Then
             sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
             sw.WriteLine("@echo off")
-            sw.WriteLine(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe " + funcBatArg(sopenfle) + " " + CStr(audiocnum) + resname)
+            sw.WriteLine(funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "eac3\eac3to.exe") + " " + funcBatArg(sopenfle) + " " + CStr(audiocnum) + resname)
             sw.WriteLine("del process.bat")
             sw.Close()
 
@@ -643,7 +645,7 @@ Public Class Form1
         sw.WriteLine("@echo off")
         ' --default-duration applies the chosen frame rate to track 0 of the raw stream, e.g.
         ' 0:24000/1001fps.
-        sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "right.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "right_f.h264")
+        sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "right.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "right_f.h264"))
         sw.WriteLine("del process.bat")
         sw.Close()
 
@@ -659,10 +661,10 @@ Public Class Form1
         ' eac3to wrote.
         If audiocnum <> 0 Then
 
-            sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "left.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264 " & AppDomain.CurrentDomain.BaseDirectory() & "sound.ac3")
+            sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264") & " " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "sound.ac3"))
 
         Else
-            sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "left.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264")
+            sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264"))
         End If
 
         sw.WriteLine("del process.bat")
@@ -670,6 +672,10 @@ Public Class Form1
 
         proc = System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         proc.WaitForExit()
+
+        If My.Computer.FileSystem.FileExists("left.mkv") = False Or My.Computer.FileSystem.FileExists("right.mkv") = False Then
+            MsgBox("Error - MKV muxing error. Please report", , "Error") : Exit Function
+        End If
 
         ' Existing targets are deleted first because CopyFile without overwrite fails when the
         ' target exists. The working copy is removed only after the target is seen, so a failed
@@ -739,7 +745,7 @@ Public Class Form1
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
-        sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i right_f.h264  -vcodec libx264 -b " + sbitrate + " -bt " + sbitrate + " right_f.avi")
+        sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i right_f.h264  -vcodec libx264 -b " + sbitrate + " -bt " + sbitrate + " right_f.avi")
         sw.WriteLine("del process.bat")
         sw.Close()
 
@@ -851,7 +857,7 @@ Public Class Form1
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
-        sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "right.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "right_f.h264")
+        sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "right.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "right_f.h264"))
         sw.WriteLine("del process.bat")
         sw.Close()
 
@@ -860,7 +866,7 @@ Public Class Form1
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
-        sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "left.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264")
+        sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "left_f.h264"))
 
         sw.WriteLine("del process.bat")
         sw.Close()
@@ -881,9 +887,8 @@ Public Class Form1
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
-        ' The chosen rate applies to the script input and to the mux; the encoded output rate is
-        ' set to 24000/1001 for every chosen rate.
-        sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i msbs.avs -vcodec libx264 -r 24000/1001 -b " + sbitrate + " -bt " + sbitrate + " comb.h264")
+        ' The chosen rate applies to the script input, to the encoded output and to the mux.
+        sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i msbs.avs -vcodec libx264 -r " + sfrmrate + " -b " + sbitrate + " -bt " + sbitrate + " comb.h264")
         sw.WriteLine("del process.bat")
         sw.Close()
         proc = System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
@@ -895,10 +900,10 @@ Public Class Form1
 
         If audiocnum <> 0 Then
 
-            sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "comb.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "comb.h264 " & AppDomain.CurrentDomain.BaseDirectory() & "sound.ac3")
+            sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "comb.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "comb.h264") & " " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "sound.ac3"))
         Else
 
-            sw.WriteLine("mkvmerge -o " & AppDomain.CurrentDomain.BaseDirectory() & "comb.mkv --default-duration 0:" + sfrmrate + "fps " & AppDomain.CurrentDomain.BaseDirectory() & "comb.h264")
+            sw.WriteLine("mkvmerge -o " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "comb.mkv") & " --default-duration 0:" + sfrmrate + "fps " & funcBatArg(AppDomain.CurrentDomain.BaseDirectory() & "comb.h264"))
         End If
 
         sw.WriteLine("del process.bat")

@@ -6,8 +6,8 @@ Public Class ConvertTests
     Private ReadOnly outputFolder As String = Path.Combine(Path.GetTempPath(), "ssif-tests", "out")
 
     ''' <summary>Opens the input, names the output (none when Nothing) and picks the format.</summary>
-    Private Function Prepare(input As String, output As String, format As String) As ProgramUnderTest
-        Dim program As New ProgramUnderTest()
+    Private Function Prepare(input As String, output As String, format As String, Optional folder As String = Nothing) As ProgramUnderTest
+        Dim program As New ProgramUnderTest(folder)
         program.ClickAndChoose("btnOpenF", input)
         If output IsNot Nothing Then
             If Directory.Exists(outputFolder) Then Directory.Delete(outputFolder, True)
@@ -31,6 +31,11 @@ Public Class ConvertTests
         Return Media.Run("ffprobe", "-v error -show_entries stream=codec_name,width,height -of compact=p=0:nk=1 """ & file & """").Trim().Replace(vbLf, " ")
     End Function
 
+    ''' <summary>One value of the first video stream, counted where asked: e.g. "r_frame_rate", "nb_read_frames".</summary>
+    Private Shared Function VideoValue(file As String, entry As String) As String
+        Return Media.Run("ffprobe", "-v error -count_frames -select_streams v:0 -show_entries stream=" & entry & " -of csv=p=0 """ & file & """").Split(CChar(vbLf))(0)
+    End Function
+
     ''' <summary>PSNR in dB between the output's frames and the two eyes of the input put together.</summary>
     Private Shared Function LikeEyes(output As String, input As String, stack As String) As Double
         Dim graph = "[1:v:0][1:v:1]" & stack & ",scale=1920:1080,format=yuv420p[eyes];[0:v]format=yuv420p[out];[out][eyes]psnr"
@@ -49,17 +54,40 @@ Public Class ConvertTests
             Convert(program)
             Assert.Equal("h264|1920|1080 ac3", Streams(Path.Combine(outputFolder, "out-l.mkv")))
             Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.mkv")))
-            Assert.Equal("24000/1001", Media.Run("ffprobe", "-v error -show_entries stream=r_frame_rate -of csv=p=0 """ & Path.Combine(outputFolder, "out-l.mkv") & """").Split(CChar(vbLf))(0))
+            Assert.Equal("24000/1001", VideoValue(Path.Combine(outputFolder, "out-l.mkv"), "r_frame_rate"))
             Assert.DoesNotContain("cabac=0", File.ReadAllText(Path.Combine(outputFolder, "out-l.mkv")))
             Assert.False(File.Exists("left_f.h264"))
             Assert.False(File.Exists("right_f.h264"))
         End Using
-        Using program = Prepare(input, "out.xxx", "formopt1")
+        Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", False), "out.xxx", "formopt1")
             program.OnUi(Sub() program.Control(Of RadioButton)("bitropt5").Checked = True)
             Convert(program)
             ' The input's eyes were made with x264's ultrafast preset, which writes cabac=0.
             Assert.Contains("cabac=0", File.ReadAllText(Path.Combine(outputFolder, "out-l.mkv")))
+            ' The right eye is muxed only once its encoder has ended.
+            Assert.Equal(VideoValue(input, "nb_read_frames"), VideoValue(Path.Combine(outputFolder, "out-r.mkv"), "nb_read_frames"))
         End Using
+        ' From a program folder whose path has a space in it.
+        Using program = Prepare(input, "out.xxx", "formopt1", ProgramUnderTest.CopyWithSpace())
+            Convert(program)
+            Assert.Equal("h264|1920|1080 ac3", Streams(Path.Combine(outputFolder, "out-l.mkv")))
+        End Using
+        ' A mux that fails (here mkvmerge ends with an error) is reported, not shown as complete.
+        Dim failing = Path.Combine(Media.folder, "failing")
+        Directory.CreateDirectory(failing)
+        File.WriteAllText(Path.Combine(failing, "mkvmerge"), "#!/bin/sh" & vbLf & "exit 2" & vbLf)
+        Media.Run("chmod", "+x """ & Path.Combine(failing, "mkvmerge") & """")
+        Dim searchPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", failing & Path.PathSeparator & searchPath)
+        Try
+            Using program = Prepare(input, "out.xxx", "formopt1")
+                program.Click("btnStart")
+                Assert.Equal("Error - MKV muxing error. Please report", program.Answer(DialogResult.OK, 600))
+                program.WaitIdle()
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searchPath)
+        End Try
     End Sub
 
     <Fact>
@@ -68,6 +96,7 @@ Public Class ConvertTests
             Convert(program)
             Assert.Equal("h264|1920|1080 pcm_s16le", Streams(Path.Combine(outputFolder, "out-l.avi")))
             Assert.Equal("h264|1920|1080", Streams(Path.Combine(outputFolder, "out-r.avi")))
+            Assert.Equal("24000/1001", VideoValue(Path.Combine(outputFolder, "out-r.avi"), "r_frame_rate"))
         End Using
         Using program = Prepare(Media.Ssif("1920x1080", "24000/1001", False), "out.xxx", "formopt2")
             Convert(program)
@@ -77,16 +106,17 @@ Public Class ConvertTests
     End Sub
 
     <Theory>
-    <InlineData("formopt3", "audioac3", "out.mkv", "h264|1920|1080 ac3", "hstack")>
-    <InlineData("formopt4", "audiomp3", "out.avi", "h264|1920|1080 mp3", "hstack")>
-    <InlineData("formopt5", "audiopcm", "out.avi", "h264|1920|1080 pcm_s16le", "vstack")>
-    Public Sub CombinedFormatsPutTheEyesTogether(format As String, audio As String, output As String, expected As String, stack As String)
-        Dim input = Media.Ssif("1920x1080", "24000/1001", True)
+    <InlineData("formopt3", "audioac3", "out.mkv", "h264|1920|1080 ac3", "hstack", "1280x720", "60000/1001")>
+    <InlineData("formopt4", "audiomp3", "out.avi", "h264|1920|1080 mp3", "hstack", "1920x1080", "24000/1001")>
+    <InlineData("formopt5", "audiopcm", "out.avi", "h264|1920|1080 pcm_s16le", "vstack", "1920x1080", "24000/1001")>
+    Public Sub CombinedFormatsPutTheEyesTogether(format As String, audio As String, output As String, expected As String, stack As String, size As String, rate As String)
+        Dim input = Media.Ssif(size, rate, True)
         Using program = Prepare(input, "out.xxx", format)
             program.OnUi(Sub() program.Control(Of RadioButton)(audio).Checked = True)
             Convert(program)
             Assert.Equal(expected, Streams(Path.Combine(outputFolder, output)))
             Assert.InRange(LikeEyes(Path.Combine(outputFolder, output), input, stack), 20, 100)
+            Assert.Equal(VideoValue(input, "nb_read_frames"), VideoValue(Path.Combine(outputFolder, output), "nb_read_frames"))
         End Using
     End Sub
 

@@ -12,11 +12,15 @@ Friend Class ProgramUnderTest
     Private ReadOnly uiThread As Threading.Thread
     Private lastClick As IAsyncResult
 
-    Public Sub New()
+    ''' <summary>The tests' own folder, where the build puts the program and its tools.</summary>
+    Private Shared ReadOnly builtFolder As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+
+    ''' <summary>Starts the program as if installed in folder (a copy from CopyWithSpace), else in the tests' folder.</summary>
+    Public Sub New(Optional folder As String = Nothing)
         ' A program started on its own sees its folder with a trailing separator, which the code
         ' relies on; the test host's folder has none.
         Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
-        setup.ApplicationBase = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+        setup.ApplicationBase = If(folder, builtFolder)
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Dim entry = GetType(WindowsApplication1.Form1).Assembly.EntryPoint
         uiThread = New Threading.Thread(Sub() entry.Invoke(Nothing, New Object() {New String() {}}))
@@ -24,6 +28,14 @@ Friend Class ProgramUnderTest
         uiThread.Start()
         Form = WaitForForm(Function(f) TypeOf f Is WindowsApplication1.Form1, 30)
     End Sub
+
+    ''' <summary>A copy of the program's folder at a path with a space in it, as under "Program Files".</summary>
+    Public Shared Function CopyWithSpace() As String
+        Dim copy = IO.Path.Combine(Media.folder, "program files") & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(copy)
+        Media.Run("cp", "-a """ & builtFolder & "."" """ & copy & """")
+        Return copy
+    End Function
 
     Public Function Control(Of T As Control)(name As String) As T
         Return CType(Form.Controls.Find(name, True)(0), T)
