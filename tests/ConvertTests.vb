@@ -75,8 +75,7 @@ Public Class ConvertTests
         ' A mux that fails (here mkvmerge ends with an error) is reported, not shown as complete.
         Dim failing = Path.Combine(Media.folder, "failing")
         Directory.CreateDirectory(failing)
-        File.WriteAllText(Path.Combine(failing, "mkvmerge"), "#!/bin/sh" & vbLf & "exit 2" & vbLf)
-        Media.Run("chmod", "+x """ & Path.Combine(failing, "mkvmerge") & """")
+        Media.WriteScript(Path.Combine(failing, "mkvmerge"), "exit 2")
         Dim searchPath = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", failing & Path.PathSeparator & searchPath)
         Try

@@ -32,6 +32,12 @@ Friend Module Media
         Return name
     End Function
 
+    ''' <summary>Writes a shell script that can be run, made of the given lines.</summary>
+    Public Sub WriteScript(name As String, lines As String)
+        File.WriteAllText(name, "#!/bin/sh" & vbLf & lines & vbLf)
+        Run("chmod", "+x """ & name & """")
+    End Sub
+
     ''' <summary>Runs a program and returns what it printed.</summary>
     Public Function Run(program As String, arguments As String) As String
         Dim info As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
