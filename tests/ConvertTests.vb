@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>J5 to J10: Start checks the choices, then each format leaves its files.</summary>
+''' <summary>Start checks the choices, then each format leaves its files.</summary>
 Public Class ConvertTests
 
     Private ReadOnly outputFolder As String = Path.Combine(Path.GetTempPath(), "ssif-tests", "out")

@@ -1,4 +1,4 @@
-''' <summary>J1, J4 and J11: the form as the program starts it, the rules between its options, and the donate picture.</summary>
+''' <summary>The form as the program starts it, the rules between its options, and the donate picture.</summary>
 Public Class FormTests
 
     <Fact>
