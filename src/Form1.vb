@@ -395,10 +395,10 @@ Public Class Form1
         Dim resname As String
         resname = ""
         Dim sw As StreamWriter
-        Dim samesize As Long
-        Dim samename As String
-        samesize = 0
-        samename = ""
+        Dim largestsize As Long
+        Dim largestname As String
+        largestsize = 0
+        largestname = ""
         ' With On Error Resume Next a failed create, write or start is skipped silently. Success
         ' is judged only by the FileExists checks on each bat and on each expected output file.
         On Error Resume Next
@@ -463,17 +463,17 @@ Public Class Form1
 
         ' The largest .sup file left by tsdemux is taken as the right eye stream. The comparison
         ' is strict and starts from zero, so an empty file is never picked and on equal sizes the
-        ' first one listed wins. With no .sup file samename stays empty and the check below
+        ' first one listed wins. With no .sup file largestname stays empty and the check below
         ' reports the missing right.h264.
         For Each fi In aryFi
-            If fi.Length > samesize Then
-                samesize = fi.Length
-                samename = fi.Name
+            If fi.Length > largestsize Then
+                largestsize = fi.Length
+                largestname = fi.Name
             End If
         Next fi
 
-        If My.Computer.FileSystem.FileExists(samename) = True Then
-            My.Computer.FileSystem.RenameFile(samename, "right.h264")
+        If My.Computer.FileSystem.FileExists(largestname) = True Then
+            My.Computer.FileSystem.RenameFile(largestname, "right.h264")
         End If
         ' On failure the user may run the demux again with a pause to read its output; the
         ' conversion stops either way.
