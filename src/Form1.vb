@@ -727,8 +727,8 @@ Public Class Form1
     Private Function funcavi(audiocnum As Integer, sopenfle As String, soutpfle As String, s3dfrmat As String, sfrmrate As String, sbitrate As String, sreslin As String) As Boolean 'AVI structure
 
         Dim sw As StreamWriter
-        Dim sreshelp As String
-        sreshelp = ""
+        Dim saudioext As String
+        saudioext = ""
 
         On Error Resume Next
 
@@ -754,14 +754,14 @@ Public Class Form1
         proc.WaitForExit()
 
         If audioac3.Checked Then
-            sreshelp = "ac3"
+            saudioext = "ac3"
         End If
         If audiopcm.Checked Then
-            sreshelp = "wav"
+            saudioext = "wav"
         End If
 
         If audiomp3.Checked Then
-            sreshelp = "mp3"
+            saudioext = "mp3"
         End If
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
@@ -769,14 +769,14 @@ Public Class Form1
         If audiocnum <> 0 Then
 
             ' For MP3, lame turns the extracted sound.wav into sound.mp3 before muxing, and
-            ' sreshelp names the file that then exists. Video and audio are both copied into
+            ' saudioext names the file that then exists. Video and audio are both copied into
             ' left_aud.avi without re-encoding.
-            If sreshelp = "mp3" Then
+            If saudioext = "mp3" Then
                 sw.WriteLine("x86\lame.exe sound.wav sound.mp3")
                 sw.WriteLine("del sound.wav")
             End If
 
-            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i sound." + sreshelp + " -i left_f.avi  -vcodec copy -acodec copy left_aud.avi")
+            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i sound." + saudioext + " -i left_f.avi  -vcodec copy -acodec copy left_aud.avi")
         Else
             sw.WriteLine("ffmpeg.exe -s " + sreslin + " -i left_f.avi  -vcodec copy left_aud.avi")
         End If
@@ -835,8 +835,6 @@ Public Class Form1
     Private Function funcsbsm(audiocnum As Integer, sopenfle As String, soutpfle As String, s3dfrmat As String, sfrmrate As String, sbitrate As String, sreslin As String) As Boolean 'Side by side master (needs avisynth)
 
         Dim sw As StreamWriter
-        Dim sreshelp As String
-        sreshelp = ""
 
         On Error Resume Next
         If bitropt5.Checked Then
@@ -961,8 +959,8 @@ Public Class Form1
     Private Function funcsbsh(audiocnum As Integer, sopenfle As String, soutpfle As String, s3dfrmat As String, sfrmrate As String, sbitrate As String, sreslin As String) As Boolean 'Side by side half (needs avisynth)
 
         Dim sw As StreamWriter
-        Dim sreshelp As String
-        sreshelp = ""
+        Dim saudioext As String
+        saudioext = ""
 
         On Error Resume Next
 
@@ -996,25 +994,25 @@ Public Class Form1
         sw.Close()
 
         If audioac3.Checked Then
-            sreshelp = "ac3"
+            saudioext = "ac3"
         End If
         If audiopcm.Checked Then
-            sreshelp = "wav"
+            saudioext = "wav"
         End If
 
         If audiomp3.Checked Then
-            sreshelp = "mp3"
+            saudioext = "mp3"
         End If
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
         If audiocnum <> 0 Then
-            If sreshelp = "mp3" Then
+            If saudioext = "mp3" Then
                 sw.WriteLine("x86\lame.exe sound.wav sound.mp3")
                 sw.WriteLine("del sound.wav")
             End If
             ' The stacked video is encoded with the audio copied as it is into comb.avi; with no
             ' track the video is encoded alone.
-            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hsbs.avs -i sound." + sreshelp + " -vcodec libx264 -acodec copy -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
+            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hsbs.avs -i sound." + saudioext + " -vcodec libx264 -acodec copy -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
         Else
 
             sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hsbs.avs -vcodec libx264 -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
@@ -1070,8 +1068,8 @@ Public Class Form1
     Private Function funcovu(audiocnum As Integer, sopenfle As String, soutpfle As String, s3dfrmat As String, sfrmrate As String, sbitrate As String, sreslin As String) As Boolean 'Over/under (needs avisynth)
 
         Dim sw As StreamWriter
-        Dim sreshelp As String
-        sreshelp = ""
+        Dim saudioext As String
+        saudioext = ""
 
         On Error Resume Next
 
@@ -1106,24 +1104,24 @@ Public Class Form1
         sw.Close()
 
         If audioac3.Checked Then
-            sreshelp = "ac3"
+            saudioext = "ac3"
         End If
         If audiopcm.Checked Then
-            sreshelp = "wav"
+            saudioext = "wav"
         End If
 
         If audiomp3.Checked Then
-            sreshelp = "mp3"
+            saudioext = "mp3"
         End If
 
         sw = File.CreateText(AppDomain.CurrentDomain.BaseDirectory() & "process.bat")
         sw.WriteLine("@echo off")
         If audiocnum <> 0 Then
-            If sreshelp = "mp3" Then
+            If saudioext = "mp3" Then
                 sw.WriteLine("x86\lame.exe sound.wav sound.mp3")
                 sw.WriteLine("del sound.wav")
             End If
-            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hovu.avs -i sound." + sreshelp + " -vcodec libx264 -acodec copy -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
+            sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hovu.avs -i sound." + saudioext + " -vcodec libx264 -acodec copy -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
         Else
             sw.WriteLine("ffmpeg.exe -s " + sreslin + " -r " + sfrmrate + " -i hovu.avs -vcodec libx264 -b " + sbitrate + " -bt " + sbitrate + " comb.avi")
         End If
